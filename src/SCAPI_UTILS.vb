@@ -79,7 +79,7 @@ Module SCAPI_UTILS
             HexToDec(Char_1, L)
             J = J + 1
             AscVal = H * 16 + L
-            BinOut = CByte(AscVal)
+            BinOut = BinOut & Chr(AscVal)
         Next I
     End Sub
 
