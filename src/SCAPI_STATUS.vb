@@ -204,6 +204,7 @@ Module SCAPI_STATUS
             Case SW_LOADFILE_NOT_AVAILABLE : error_text = "LOADFILE NOT AVAILABLE"
             Case SW_INSTALL_NOT_AVAILABLE : error_text = "INSTALL NOT AVAILABLE"
             Case SW_APP_NOT_AVAILABLE : error_text = "APP NOT AVAILABLE"
+            Case SW_ALGO_NOT_AVAILABLE : error_text = "ALGORITHM NOT AVAILABLE"
             Case SW_PIN_NOT_AVAILABLE : error_text = "PIN NOT AVAILABLE"
             Case SW_CARD_NOT_SUPPORTED : error_text = "CARD NOT SUPPORTED"
             Case SW_NOT_ENABLED : error_text = "NOT ENABLED"

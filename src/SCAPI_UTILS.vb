@@ -139,7 +139,7 @@ Module SCAPI_UTILS
         For i = 1 To pin_len Step 2
             ch = Asc(Mid(pin, i, 1)) ' Convert character to ascii value
 
-            first_digit = ch / 10
+            first_digit = ch \ 10
             second_digit = ch Mod 10
             pin2 = pin2 & (first_digit * 10) & (second_digit * 10)
             pin2_len = pin2_len + 2

@@ -50,7 +50,7 @@ Public Class ScapiUtilsTests
     Public Sub Pinx_reads_odd_characters_and_appends()
         Dim pin2 = "x", pin2_len = 1
         pinx("1234", 4, pin2, pin2_len)
-        Assert.Equal("x50905010", pin2)
+        Assert.Equal("x40905010", pin2)
         Assert.Equal(5, pin2_len)
     End Sub
 
