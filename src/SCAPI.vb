@@ -143,12 +143,12 @@ Module SCAPI_COM
         Dim ret As Short = 0
         Dim com_buf As String
         Dim buflen As Integer
-        Dim try_count As Integer
-        Dim data1 As String
-        Dim data2 As String
-        Dim data3 As String
-        Dim data4 As String
-        Dim data5 As String
+        Dim time_out As Integer
+        Dim card_sn As String
+        Dim chip As String
+        Dim os As String
+        Dim pre_perso As String
+        Dim perso As String
 
         SetDebugOption(DEBUG1 Or DEBUG2 Or DEBUG8)
 
@@ -161,11 +161,10 @@ Module SCAPI_COM
         buflen = 100
         com_buf = Space(buflen)
 
-        ' Passed as the timeOut argument of GetCardStatus.
-        try_count = 200
+        time_out = 200
 
         ' Only reached after OpenReader succeeds. card_type is filled by this call.
-        ret = GetCardStatus(com_buf, buflen, try_count, card_type, status)
+        ret = GetCardStatus(com_buf, buflen, time_out, card_type, status)
         If (ret <> 0) Then
             err_code = status
             Return ret
@@ -175,14 +174,14 @@ Module SCAPI_COM
         ' Removes the space padding left from the preallocated buffer.
         m_atr = Trim(com_buf)
 
-        data1 = New String(" "c, 1000)
-        data2 = New String(" "c, 1000)
-        data3 = New String(" "c, 1000)
-        data4 = New String(" "c, 1000)
-        data5 = New String(" "c, 1000)
+        card_sn = New String(" "c, 1000)
+        chip = New String(" "c, 1000)
+        os = New String(" "c, 1000)
+        pre_perso = New String(" "c, 1000)
+        perso = New String(" "c, 1000)
         ' The result of this call becomes the result of Open_Reader, even though the reader is
         ' already open by this point.
-        ret = GetCardInfo(data1, data2, data3, data4, data5, status)
+        ret = GetCardInfo(card_sn, chip, os, pre_perso, perso, status)
         err_code = status
 
         Return ret
@@ -270,10 +269,10 @@ Module SCAPI_OPE
 
     '/***************** SCAPI: Manage Applet Status ********************/
     Declare Function GetInfoADM Lib "scapi_ope.dll" (ByVal version As String, _
-                                                     ByRef status As Integer, _
+                                                     ByRef state As Integer, _
                                                      ByRef authorize As Integer, _
                                                      ByVal laser_number As String, _
-                                                     ByRef p4 As Integer) As Short
+                                                     ByRef status As Integer) As Short
 
     Declare Function GetInfoACM Lib "scapi_ope.dll" (ByVal version As String, _
                                                      ByRef auth_status As Integer, _
@@ -281,9 +280,9 @@ Module SCAPI_OPE
 
 
     Declare Function GetInfoTemplate Lib "scapi_ope.dll" (ByVal version As String, _
-                                                          ByRef status As Integer, _
+                                                          ByRef state As Integer, _
                                                           ByVal share_data As String, _
-                                                          ByRef p3 As Integer) As Short
+                                                          ByRef status As Integer) As Short
 
     '/***************** SCAPI: Authorize ********************/
     Declare Function VerifyPIN Lib "scapi_ope.dll" (ByVal pin_id As Integer, _
@@ -317,21 +316,21 @@ Module SCAPI_OPE
     '/***************** Wapper Function *****************************************/
     Public Function GetInfo_ADM(ByVal card_type As Integer, ByRef version As String, ByRef state As Integer, ByRef authorize As Integer, ByRef laser_number As String, ByRef err_code As Integer) As Short
         Dim ret As Short = 0
-        Dim p2 As Integer = 0
+        Dim status As Integer = 0
 
         '/***************** ADMINISTRATOR GXP-R3 *************************/
 
-        ret = GetInfoADM(version, state, authorize, laser_number, p2)
-        err_code = p2
+        ret = GetInfoADM(version, state, authorize, laser_number, status)
+        err_code = status
 
         Return ret
     End Function
     Public Function GetInfo_ACM(ByVal card_type As Integer, ByRef version As String, ByRef auth_status As Integer, ByRef err_code As Integer) As Short
         Dim ret As Short = 0
-        Dim p2 As Integer = 0
+        Dim status As Integer = 0
 
-        ret = GetInfoACM(version, auth_status, p2)
-        err_code = p2
+        ret = GetInfoACM(version, auth_status, status)
+        err_code = status
 
         Return ret
     End Function
@@ -339,11 +338,11 @@ Module SCAPI_OPE
                                    ByRef err_code As Integer) As Short
 
         Dim ret As Short = 0
-        Dim p1 As Integer = 0
+        Dim status As Integer = 0
 
         ' share_data is a string buffer that must be pre-padded, as for GetInfo_ADM.
-        ret = GetInfoTemplate(version, state, share_data, p1)
-        err_code = p1
+        ret = GetInfoTemplate(version, state, share_data, status)
+        err_code = status
 
         Return ret
     End Function
@@ -353,14 +352,12 @@ Module SCAPI_OPE
                                    ByRef try_remain As Integer, ByRef err_code As Integer) As Short
 
         Dim ret As Short = 0
-        Dim p1 As Integer = 0
-        Dim p2 As Integer = 0
+        Dim status As Integer = 0
+        Dim remain As Integer = 0
 
-        ' The native order is try_remain and then status, which is why p2 and p1 are passed in
-        ' that order.
-        ret = VerifyPIN(pin_id, share_data, p2, p1)
-        try_remain = p2
-        err_code = p1
+        ret = VerifyPIN(pin_id, share_data, remain, status)
+        try_remain = remain
+        err_code = status
 
         Return ret
     End Function
@@ -369,12 +366,12 @@ Module SCAPI_OPE
                                            ByVal data_size As Integer, ByRef dataBuf As String, ByRef err_code As Integer) As Short
 
         Dim ret As Short = 0
-        Dim p1 As Integer = 0
+        Dim status As Integer = 0
 
         ' dataBuf must already hold at least data_size characters, because the native call writes
         ' into the existing string.
-        ret = ReadData(block_id, offset, data_size, dataBuf, p1)
-        err_code = p1
+        ret = ReadData(block_id, offset, data_size, dataBuf, status)
+        err_code = status
 
         Return ret
     End Function
