@@ -108,7 +108,7 @@ Module SCAPI_COM
         SetDebugOption(DEBUG1 Or DEBUG2 Or DEBUG8)
 
         ret = ListReader(reader, status)
-        If (ret <> 0) Then
+        If (ret <> SCAPI_SUCCESS) Then
             err_code = status
             Return ret
         End If
@@ -153,7 +153,7 @@ Module SCAPI_COM
         SetDebugOption(DEBUG1 Or DEBUG2 Or DEBUG8)
 
         ret = OpenReader(reader_name, status)
-        If (ret <> 0) Then
+        If (ret <> SCAPI_SUCCESS) Then
             err_code = status
             Return ret
         End If
@@ -165,7 +165,7 @@ Module SCAPI_COM
 
         ' Only reached after OpenReader succeeds. card_type is filled by this call.
         ret = GetCardStatus(com_buf, buflen, time_out, card_type, status)
-        If (ret <> 0) Then
+        If (ret <> SCAPI_SUCCESS) Then
             err_code = status
             Return ret
         End If

@@ -30,25 +30,25 @@ Public Class ScapiTests
     Public Sub Card_session_reads_what_the_card_holds()
         use_reader(CARD)
         Dim readers As String() = Nothing, err As Integer, card_type As Integer
-        Assert.Equal(0S, List_Reader(readers, err))
+        Assert.Equal(SCAPI_SUCCESS, List_Reader(readers, err))
         Assert.Equal({"Desk Reader 1", "Thai ID Reader 2"}, readers)
 
-        Assert.Equal(0S, Open_Reader(readers(1), card_type, err))
+        Assert.Equal(SCAPI_SUCCESS, Open_Reader(readers(1), card_type, err))
         Assert.Equal(CARD_GXP_PROR3, card_type)
         Assert.Equal("3B6800000073C84013009000", m_atr)
-        Assert.Equal(0S, Select_Applet(MOI_AID, err))
+        Assert.Equal(SCAPI_SUCCESS, Select_Applet(MOI_AID, err))
 
         Dim version = Space(APPLET_VERSION_SIZE), laser = Space(LASER_ID_SIZE), state As Integer, authorize As Integer
-        Assert.Equal(0S, GetInfo_ADM(card_type, version, state, authorize, laser, err))
+        Assert.Equal(SCAPI_SUCCESS, GetInfo_ADM(card_type, version, state, authorize, laser, err))
         Assert.Equal({"01.02", "ME0-1234567-89"}, {version, laser.Trim})
         Assert.Equal({APPLET_STATE_OPERATIONAL, AUTHORIZE_PIN}, {CShort(state), CShort(authorize)})
 
         Dim tries As Integer
-        Assert.Equal(0S, Verify_PIN(card_type, PIN_ID_1, SHARE_DATA_NONE, tries, err))
+        Assert.Equal(SCAPI_SUCCESS, Verify_PIN(card_type, PIN_ID_1, SHARE_DATA_NONE, tries, err))
         Assert.Equal(3, tries)
 
         Dim data = Space(8)
-        Assert.Equal(0S, Read_Data(card_type, DATA_BLOCK_MOI_1, 4, 8, data, err))
+        Assert.Equal(SCAPI_SUCCESS, Read_Data(card_type, DATA_BLOCK_MOI_1, 4, 8, data, err))
         Assert.Equal("NAME1234", data)
 
         close_reader()
