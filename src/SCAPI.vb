@@ -170,7 +170,6 @@ Module SCAPI_COM
             Return ret
         End If
 
-        m_atr = Space(buflen * 2 + 1)
         ' Removes the space padding left from the preallocated buffer.
         m_atr = Trim(com_buf)
 

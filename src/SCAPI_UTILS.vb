@@ -96,7 +96,6 @@ Module SCAPI_UTILS
         Dim H, L As Short
         Dim Char_1 As String
         Dim I As Short
-        Dim Mang(Temp)
         Dim AscVal As Short
         For I = 0 To Temp - 1
             Char_1 = Mid(StrIn, J, 1)

@@ -8,7 +8,6 @@ Public NotInheritable Class Simple3Des
         ByVal key As String,
         ByVal length As Integer) As Byte()
 
-        Dim sha1 As New SHA1CryptoServiceProvider()
         Dim sha256 As New SHA256CryptoServiceProvider()
 
         ' (256/8) 32 bytes = 256 bit
