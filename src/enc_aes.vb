@@ -9,13 +9,13 @@ Module enc_aes
         Dim encrypted As String = ""
         Try
             Dim hash(31) As Byte
-            Dim temp As Byte() = Hash_AES.ComputeHash(ASCIIEncoding.UTF8.GetBytes(pass))
+            Dim temp As Byte() = Hash_AES.ComputeHash(Encoding.UTF8.GetBytes(pass))
             Array.Copy(temp, 0, hash, 0, 31)
             AES.Key = hash
             AES.Mode = CipherMode.ECB
-            Dim DESEncrypter As ICryptoTransform = AES.CreateEncryptor
-            Dim Buffer As Byte() = ASCIIEncoding.UTF8.GetBytes(input)
-            encrypted = Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            Dim AESEncrypter As ICryptoTransform = AES.CreateEncryptor
+            Dim Buffer As Byte() = Encoding.UTF8.GetBytes(input)
+            encrypted = Convert.ToBase64String(AESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Return encrypted
         Catch ex As Exception
         End Try
@@ -29,13 +29,13 @@ Module enc_aes
         Dim decrypted As String = ""
         Try
             Dim hash(31) As Byte
-            Dim temp As Byte() = Hash_AES.ComputeHash(ASCIIEncoding.UTF8.GetBytes(pass))
+            Dim temp As Byte() = Hash_AES.ComputeHash(Encoding.UTF8.GetBytes(pass))
             Array.Copy(temp, 0, hash, 0, 31)
             AES.Key = hash
             AES.Mode = CipherMode.ECB
-            Dim DESDecrypter As ICryptoTransform = AES.CreateDecryptor
+            Dim AESDecrypter As ICryptoTransform = AES.CreateDecryptor
             Dim Buffer As Byte() = Convert.FromBase64String(input)
-            decrypted = ASCIIEncoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
+            decrypted = Encoding.UTF8.GetString(AESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length))
             Return decrypted
         Catch ex As Exception
         End Try
