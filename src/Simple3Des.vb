@@ -30,27 +30,27 @@ Public NotInheritable Class Simple3Des
 
 
         Dim plaintextBytes() As Byte
-        ' Hint: Use the "Unicode" encoding selection in Encoding for Unicode compatibility.
+        ' Use the "Unicode" encoding selection in Encoding for Unicode compatibility.
         plaintextBytes = System.Text.Encoding.Unicode.GetBytes(plaintext)
 
-        ' 17. Create a new MemoryStream using the MemoryStream() constructor.
+        ' Create a new MemoryStream using the MemoryStream() constructor.
         Dim ms As New System.IO.MemoryStream
 
-        ' 18. Create a new CryptoStream using the MemoryStream 
+        ' Create a new CryptoStream using the MemoryStream
         ' and the CryptoStream.CreateEncryptor(Key, IV) method.
         Dim encStream As New CryptoStream(ms,
         Me.TripleDes.CreateEncryptor(),
         System.Security.Cryptography.CryptoStreamMode.Write)
 
-        ' 19. Write the byte array to the crypto stream and flush it.
+        ' Write the byte array to the crypto stream and flush it.
         encStream.Write(plaintextBytes, 0, plaintextBytes.Length)
         encStream.FlushFinalBlock()
 
-        ' 20. Get an array of bytes from the MemoryStream that holds the 
-        '     encrypted data by calling the MemoryStream.ToArray method.
+        ' Get an array of bytes from the MemoryStream that holds the
+        ' encrypted data by calling the MemoryStream.ToArray method.
         Dim encryptedBytes() As Byte = ms.ToArray
 
-        ' 22. Return the encrypted byte array as a string.
+        ' Return the encrypted byte array as a string.
         Return System.Convert.ToBase64String(encryptedBytes)
 
     End Function
@@ -59,29 +59,28 @@ Public NotInheritable Class Simple3Des
         ByVal encryptedtext As String) As String
 
 
-        ' 7. Convert the encrypted text string to a byte array. 
+        ' Convert the encrypted text string to a byte array.
         Dim encryptedBytes() As Byte = System.Convert.FromBase64String(encryptedtext)
-        ' Hint: Use the Convert.FromBase64String() method.
 
-        ' 8. Create a new MemoryStream object to contain the encrypted bytes.
+        ' Create a new MemoryStream object to contain the encrypted bytes.
         Dim ms As New System.IO.MemoryStream
 
-        ' 9. Create a new CryptoStream object to decrypt the byte array.
+        ' Create a new CryptoStream object to decrypt the byte array.
         Dim decStream As New CryptoStream(ms,
             Me.TripleDes.CreateDecryptor(),
             System.Security.Cryptography.CryptoStreamMode.Write)
 
-        ' 10. Write the byte array to the crypto stream and flush it.
+        ' Write the byte array to the crypto stream and flush it.
         decStream.Write(encryptedBytes, 0, encryptedBytes.Length)
         decStream.FlushFinalBlock()
 
-        ' 11. Get an array of bytes from the 
-        '     MemoryStream that holds the decrypted data 
-        '     by calling the MemoryStream.ToArray() method.
+        ' Get an array of bytes from the
+        ' MemoryStream that holds the decrypted data
+        ' by calling the MemoryStream.ToArray() method.
         Dim plainBytes() As Byte = ms.ToArray
 
-        ' 12. Return the unencrypted byte array as a string 
-        '      by using the Unicode encoding object.
+        ' Return the unencrypted byte array as a string
+        ' by using the Unicode encoding object.
         Return System.Text.Encoding.Unicode.GetString(plainBytes)
 
     End Function
